@@ -61,7 +61,7 @@ Public Class Form1
         ElseIf IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.Windows) & "\system32\robocopy.exe") Then
             robocopy = Environment.GetFolderPath(Environment.SpecialFolder.Windows) & "\system32\robocopy.exe"
         Else
-            robocopy = Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) & "\MMirror\robocopy.exe"
+            robocopy = (Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles) & "\MMirror\robocopy.exe").Replace("\"c, Path.DirectorySeparatorChar)
         End If
 
         ' This replaces the initial value, and this path is what gets written to the Run key.
@@ -102,8 +102,12 @@ Public Class Form1
     End Sub
 
     Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.WindowState = FormWindowState.Minimized
+        ' Under Mono a handle recreated while Load runs raises Load again, so that call returns.
+        Static loading As Boolean
+        If loading Then Exit Sub
+        loading = True
         Me.ShowInTaskbar = False
+        Me.WindowState = FormWindowState.Minimized
         NotifyIcon1.Visible = True
 
         ' MyStrings must run first because it sets srceFile and destFile, which Restore and DoSync
@@ -138,11 +142,11 @@ Public Class Form1
     End Sub
 
     Private Sub btnRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnRemove.Click
-        ' With MultiSimple selection, SelectedItem returns the first selected item, so removal
-        ' repeats until none are selected.
-        While ListBox1.SelectedItems.Count > 0
-            ListBox1.Items.Remove(ListBox1.SelectedItem)
-        End While
+        ' The selected items are taken first, because Mono clears the selection when an item is
+        ' removed.
+        For Each item In ListBox1.SelectedItems.Cast(Of Object)().ToList()
+            ListBox1.Items.Remove(item)
+        Next
 
     End Sub
 
@@ -271,7 +275,7 @@ Public Class Form1
             ' This rejects a folder that would land inside itself. For example, with mirror "D:\M"
             ' and folder "D:\M\Docs", the target "D:\M\Docs" contains the folder. With mirror
             ' "C:\Work\M" and folder "C:\Work", the target "C:\Work\M\Work" contains "C:\Work".
-            If InStr(TextBox1.Text & "\" & TestStrInfoName, ListBox1.Items.Item(I)) <> 0 Then
+            If InStr((TextBox1.Text & "\" & TestStrInfoName).Replace("\"c, Path.DirectorySeparatorChar), ListBox1.Items.Item(I)) <> 0 Then
                 MsgBox("Cannot point Mirror to itself")
                 Return 0
             End If
@@ -764,8 +768,8 @@ Public Class Form1
     ''' </summary>
     Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         e.Cancel = True
-        Me.WindowState = FormWindowState.Minimized
         Me.ShowInTaskbar = False
+        Me.WindowState = FormWindowState.Minimized
         If e.CloseReason = CloseReason.WindowsShutDown Then
             e.Cancel = True
             StopProcess()
