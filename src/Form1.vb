@@ -795,6 +795,8 @@ Public Class Form1
             Me.Show()
             Me.WindowState = FormWindowState.Normal
             Me.ShowInTaskbar = True
+            ' Under Mono a window that a window manager minimized comes back only when activated.
+            Me.Activate()
         Catch ex As Exception
 
         End Try
@@ -805,6 +807,8 @@ Public Class Form1
             Me.Show()
             Me.WindowState = FormWindowState.Normal
             Me.ShowInTaskbar = True
+            ' Under Mono a window that a window manager minimized comes back only when activated.
+            Me.Activate()
         Catch ex As Exception
 
         End Try

@@ -87,12 +87,14 @@ Module Robocopy
 
         For Each file In files
             Dim copy As New FileInfo(Path.Combine(target.FullName, file.Name))
+            ' Times less than a millisecond apart are the same: Mono sets a copy's time to the microsecond.
+            Dim newer As Double = (file.LastWriteTimeUtc - copy.LastWriteTimeUtc).TotalMilliseconds
             Dim tag As String
             If Not copy.Exists Then
                 tag = "New File"
-            ElseIf file.LastWriteTimeUtc > copy.LastWriteTimeUtc Then
+            ElseIf newer >= 1 Then
                 tag = "Newer"
-            ElseIf file.LastWriteTimeUtc < copy.LastWriteTimeUtc Then
+            ElseIf newer <= -1 Then
                 If excludeOlder Then Continue For
                 tag = "Older"
             ElseIf file.Length <> copy.Length Then
@@ -104,7 +106,9 @@ Module Robocopy
             out.WriteLine("  0%")
             ' /COPY:DAT: data, attributes and times.
             If Attempt("Copying File", file.FullName, Sub()
-                                                          file.CopyTo(copy.FullName, True)
+                                                          Using reading = file.OpenRead(), writing As New FileStream(copy.FullName, FileMode.Create)
+                                                              reading.CopyTo(writing)
+                                                          End Using
                                                           IO.File.SetLastWriteTimeUtc(copy.FullName, file.LastWriteTimeUtc)
                                                           IO.File.SetAttributes(copy.FullName, file.Attributes)
                                                       End Sub) Then

@@ -129,7 +129,7 @@ Public Class JobTests
 
         Form.btnStart.PerformClick()
         Assert.Equal("Start", Form.btnStart.Text)
-        Assert.All(CType(Form.MyListProcess, List(Of Process)), Sub(p) Assert.True(p.HasExited))
+        Assert.All(CType(Form.MyListProcess, List(Of Process)), Sub(p) Assert.True(p.WaitForExit(5000)))
         Assert.True(WaitFor(Function() Form.msgLabel.Text = "MMirror service is not running"))
     End Sub
 
