@@ -27,10 +27,11 @@ Module Robocopy
         Dim source As String = args(0).Replace("\"c, Path.DirectorySeparatorChar)
         Dim target As String = args(1).Replace("\"c, Path.DirectorySeparatorChar)
         Do
+            ' /MON: runs again after each change seen in the source since this pass began, until
+            ' the process is killed.
+            Dim seen As String = Snapshot(source)
             CopyFolder(New DirectoryInfo(source), New DirectoryInfo(target))
             If Not monitor Then Exit Do
-            ' /MON: runs again after each change seen in the source, until the process is killed.
-            Dim seen As String = Snapshot(source)
             Do
                 Threading.Thread.Sleep(1000)
             Loop While Snapshot(source) = seen
