@@ -26,6 +26,12 @@ Public MustInherit Class Harness
         Return Directory.CreateDirectory(Path.Combine(Root, name)).FullName
     End Function
 
+    Protected Sub WriteSettings(ByVal mirror As String, ByVal ParamArray folders As String())
+        Directory.CreateDirectory(Settings)
+        File.WriteAllLines(Path.Combine(Settings, "folders.ini"), folders)
+        File.WriteAllLines(Path.Combine(Settings, "mirror.ini"), {mirror})
+    End Sub
+
     Protected Function Ini(ByVal name As String) As String
         Return File.ReadAllText(Path.Combine(Settings, name))
     End Function
@@ -68,13 +74,17 @@ Public MustInherit Class Harness
         End Try
     End Sub
 
+    Private Shared Function Member(ByVal name As String) As FieldInfo
+        Return GetType(Form1).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)
+    End Function
+
     Protected Function Field(ByVal name As String) As Object
-        Return GetType(Form1).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(Form)
+        Return Member(name).GetValue(Form)
     End Function
 
     ''' <summary>Hands Form1 one line of robocopy's output, as it arrives in the given stage.</summary>
     Protected Sub Output(ByVal stage As Integer, ByVal line As String)
-        GetType(Form1).GetField("SeqCounter", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(Form, stage)
+        Member("SeqCounter").SetValue(Form, stage)
         GetType(Form1).GetMethod("Sync_Output", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Form, {line})
     End Sub
 

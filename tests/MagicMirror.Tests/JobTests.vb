@@ -20,9 +20,7 @@ Public Class JobTests
     <Fact>
     Sub StartLoadsSavedSettings()
         Dim docs = Folder("Docs"), pics = Folder("Pics"), mirror = Folder("M")
-        Directory.CreateDirectory(Settings)
-        File.WriteAllLines(Path.Combine(Settings, "folders.ini"), {docs, pics})
-        File.WriteAllLines(Path.Combine(Settings, "mirror.ini"), {mirror})
+        WriteSettings(mirror, docs, pics)
         Start()
         Assert.Equal({docs, pics}, Form.ListBox1.Items.Cast(Of String)())
         Assert.Equal(mirror, Form.TextBox1.Text)
@@ -92,8 +90,7 @@ Public Class JobTests
     <Fact>
     Sub RestoreReloadsTheSavedSettings()
         Start()
-        File.WriteAllLines(Path.Combine(Settings, "folders.ini"), {"/w/Docs", "/w/Pics"})
-        File.WriteAllLines(Path.Combine(Settings, "mirror.ini"), {"/m"})
+        WriteSettings("/m", "/w/Docs", "/w/Pics")
         Form.ListBox1.Items.Add("/other")
         Form.TextBox1.Text = "/elsewhere"
         Form.btnRestore.PerformClick()
