@@ -273,9 +273,10 @@ Public Class Form1
             Dim TestStrInfoName As String
             TestStrInfoName = TestStrInfo.Name
             ' This rejects a folder that would land inside itself. For example, with mirror "D:\M"
-            ' and folder "D:\M\Docs", the target "D:\M\Docs" contains the folder. With mirror
-            ' "C:\Work\M" and folder "C:\Work", the target "C:\Work\M\Work" contains "C:\Work".
-            If InStr((TextBox1.Text & "\" & TestStrInfoName).Replace("\"c, Path.DirectorySeparatorChar), ListBox1.Items.Item(I)) <> 0 Then
+            ' and folder "D:\M\Docs", the target "D:\M\Docs" lies in the folder. With mirror
+            ' "C:\Work\M" and folder "C:\Work", the target "C:\Work\M\Work" lies in "C:\Work", but
+            ' with mirror "C:\Workspace\M" it does not.
+            If InStr((TextBox1.Text & "\" & TestStrInfoName & "\").Replace("\"c, Path.DirectorySeparatorChar), TestStr.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar) = 1 Then
                 MsgBox("Cannot point Mirror to itself")
                 Return 0
             End If
@@ -341,10 +342,14 @@ Public Class Form1
             Exit Sub
         End If
         dests.Close()
+        ' The loop holds a count of its own until every copy is started, so a copy that ends
+        ' before the rest are started cannot bring the count to zero and start the next stage.
+        Threading.Interlocked.Increment(ProcessCounter)
         While srces.Peek > -1
             srce = srces.ReadLine
             If srce = "" Then
                 srces.Close()
+                Threading.Interlocked.Decrement(ProcessCounter)
                 Restore()
                 Exit Sub
             End If
@@ -388,7 +393,7 @@ Public Class Form1
                 MyListProcess.Add(MyProcess)
                 ' MyProcess_Exited counts this down and advances to the next stage only when it
                 ' reaches zero.
-                ProcessCounter = ProcessCounter + 1
+                Threading.Interlocked.Increment(ProcessCounter)
                 MyProcess.Start()
                 MyProcess.BeginOutputReadLine()
                 ' Stderr is read with no handler attached so its pipe is drained. Only stdout
@@ -400,6 +405,7 @@ Public Class Form1
             End Try
         End While
         srces.Close()
+        MyProcess_Exited(Nothing, EventArgs.Empty)
     End Sub
 
     ''' <summary>
@@ -416,6 +422,8 @@ Public Class Form1
 
 
         dests.Close()
+        ' As in DoSync, the loop holds a count of its own until every copy is started.
+        Threading.Interlocked.Increment(ProcessCounter)
 
         While srces.Peek > -1
             srce = srces.ReadLine
@@ -442,7 +450,7 @@ Public Class Form1
                 AddHandler MyProcess.Exited, AddressOf MyProcess_Exited
                 'collect into a global process list
                 MyListProcess.Add(MyProcess)
-                ProcessCounter = ProcessCounter + 1
+                Threading.Interlocked.Increment(ProcessCounter)
                 MyProcess.Start()
                 MyProcess.BeginOutputReadLine()
                 MyProcess.BeginErrorReadLine()
@@ -451,6 +459,7 @@ Public Class Form1
             End Try
         End While
         srces.Close()
+        MyProcess_Exited(Nothing, EventArgs.Empty)
     End Sub
 
 
@@ -495,7 +504,7 @@ Public Class Form1
                 AddHandler MyProcess.Exited, AddressOf MyProcess_Exited
                 'collect into a global process list
                 MyListProcess.Add(MyProcess)
-                ProcessCounter = ProcessCounter + 1
+                Threading.Interlocked.Increment(ProcessCounter)
                 MyProcess.Start()
                 MyProcess.BeginOutputReadLine()
                 MyProcess.BeginErrorReadLine()
@@ -508,12 +517,12 @@ Public Class Form1
     End Sub
 
     ''' <summary>
-    ''' This is raised on a thread-pool thread. When the last counted copy exits, it starts the next
-    ''' stage, so the order is 1 → 2 → 3. Stage 3 has no successor.
+    ''' This is raised on a thread-pool thread, and called once more by DoSync and DoMir when they
+    ''' have started every copy. When the count reaches zero, it starts the next stage, so the order
+    ''' is 1 → 2 → 3. Stage 3 has no successor.
     ''' </summary>
     Private Sub MyProcess_Exited(ByVal sender As Object, ByVal e As EventArgs)
-        ProcessCounter = ProcessCounter - 1
-        If ProcessCounter = 0 Then
+        If Threading.Interlocked.Decrement(ProcessCounter) = 0 Then
             Select Case SeqCounter
                 Case 1 'Mirror is copied to local computer, copy to Mirror now
                     DoMir()
@@ -528,17 +537,19 @@ Public Class Form1
 
 
     ''' <summary>
-    ''' This kills every process started since launch, because the list is never cleared.
-    ''' Already-exited ones are skipped. SeqCounter set to 0 makes Sync_Output show the paused
-    ''' state. If a Kill throws, the rest are skipped and SeqCounter keeps its stage.
+    ''' This kills every process started since the last stop, then clears the list. Already-exited
+    ''' ones are skipped. SeqCounter is set to 0 first, so a killed copy's Exited starts no next
+    ''' stage, and Sync_Output shows the paused state. If a Kill throws, the rest are skipped and
+    ''' stay listed.
     ''' </summary>
     Sub StopProcess()
         Try
+            SeqCounter = 0
             For Each MyProcess In MyListProcess
                 'check to see if the program hasn't already terminated
                 If MyProcess.HasExited = False Then MyProcess.Kill()
             Next
-            SeqCounter = 0
+            MyListProcess.Clear()
         Catch ex As Exception
 
         End Try

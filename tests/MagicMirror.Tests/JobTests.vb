@@ -124,9 +124,10 @@ Public Class JobTests
         File.Delete(Path.Combine(pics, "p.txt"))
         Assert.True(WaitFor(Function() File.Exists(Path.Combine(mirror, "Pics", "late.txt")) AndAlso Not File.Exists(Path.Combine(mirror, "Pics", "p.txt"))))
 
+        Dim copies = CType(Form.MyListProcess, List(Of Process)).ToList()
         Form.btnStart.PerformClick()
         Assert.Equal("Start", Form.btnStart.Text)
-        Assert.All(CType(Form.MyListProcess, List(Of Process)), Sub(p) Assert.True(p.WaitForExit(5000)))
+        Assert.All(copies, Sub(p) Assert.True(p.WaitForExit(5000)))
         Assert.True(WaitFor(Function() Form.msgLabel.Text = "MMirror service is not running"))
     End Sub
 
