@@ -6,7 +6,7 @@ Public Class Form1
     ''' Console tools like robocopy write in the OEM code page, so redirected output is decoded with
     ''' it to keep non-ASCII file names readable.
     ''' </summary>
-    Dim systemencoding As System.Text.Encoding = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentUICulture.TextInfo.OEMCodePage)
+    Dim oemEncoding As System.Text.Encoding = System.Text.Encoding.GetEncoding(System.Globalization.CultureInfo.CurrentUICulture.TextInfo.OEMCodePage)
 
     Dim srceFile As String = ""
     Dim destFile As String = ""
@@ -23,7 +23,7 @@ Public Class Form1
     Dim MirParam As String = "/XJ /MIR /XO /XA:SHT /COPY:DAT /R:10 /W:1 /MT:16 /NS /NJH"
     Dim MonParam As String = "/XJ /MIR /XO /XA:SHT /COPY:DAT /R:10 /W:1 /MT:16 /MON:1 /NS /NJH"
 
-    Dim strWork As String = ""
+    Dim robocopyArgs As String = ""
 
     Dim robocopy As String = ""
 
@@ -84,18 +84,18 @@ Public Class Form1
         Else
             ' An empty file is created so the later StreamReaders always find both files. Empty
             ' settings make Restore show the window.
-            Dim wLogFile = IO.File.CreateText(MMirSettings & "\folders.ini")
-            wLogFile.Flush()
-            wLogFile.Close()
+            Dim iniWriter = IO.File.CreateText(MMirSettings & "\folders.ini")
+            iniWriter.Flush()
+            iniWriter.Close()
             srceFile = MMirSettings & "\folders.ini"
         End If
 
         If IO.File.Exists(MMirSettings & "\mirror.ini") Then
             destFile = MMirSettings & "\mirror.ini"
         Else
-            Dim wLogFile = IO.File.CreateText(MMirSettings & "\mirror.ini")
-            wLogFile.Flush()
-            wLogFile.Close()
+            Dim iniWriter = IO.File.CreateText(MMirSettings & "\mirror.ini")
+            iniWriter.Flush()
+            iniWriter.Close()
             destFile = MMirSettings & "\mirror.ini"
         End If
 
@@ -282,12 +282,12 @@ Public Class Form1
             End If
         Next
 
-        Dim wLogFile As New IO.StreamWriter(srceFile)
+        Dim iniWriter As New IO.StreamWriter(srceFile)
 
         For I = 0 To ListBox1.Items.Count - 1
-            wLogFile.WriteLine(ListBox1.Items.Item(I))
+            iniWriter.WriteLine(ListBox1.Items.Item(I))
         Next
-        wLogFile.Close()
+        iniWriter.Close()
 
 
         If TextBox1.Text = "" Then
@@ -295,9 +295,9 @@ Public Class Form1
             Return 0
         End If
 
-        wLogFile = New IO.StreamWriter(destFile)
-        wLogFile.WriteLine(TextBox1.Text)
-        wLogFile.Close()
+        iniWriter = New IO.StreamWriter(destFile)
+        iniWriter.WriteLine(TextBox1.Text)
+        iniWriter.Close()
 
         ExitC = 1
 
@@ -371,21 +371,21 @@ Public Class Form1
 
             ' Arguments are source then target: the mirror subfolder first, then the local folder.
             ' For example, "E:\M\Docs" "C:\Work\Docs".
-            strWork = " """ & dest & "\" & dirName & """ """ & srce & """ " & param
+            robocopyArgs = " """ & dest & "\" & dirName & """ """ & srce & """ " & param
             Try
                 MyProcess = New Process()
                 MyProcess.EnableRaisingEvents = True
                 With MyProcess.StartInfo
                     .FileName = robocopy
-                    .Arguments = strWork
+                    .Arguments = robocopyArgs
                     .UseShellExecute = False
                     .CreateNoWindow = True
                     .RedirectStandardInput = True
                     .RedirectStandardOutput = True
                     .RedirectStandardError = True
                     .WindowStyle = ProcessWindowStyle.Hidden
-                    .StandardOutputEncoding = systemencoding
-                    .StandardErrorEncoding = systemencoding
+                    .StandardOutputEncoding = oemEncoding
+                    .StandardErrorEncoding = oemEncoding
                 End With
                 AddHandler MyProcess.OutputDataReceived, AddressOf Async_Data_Received
                 AddHandler MyProcess.Exited, AddressOf MyProcess_Exited
@@ -430,21 +430,21 @@ Public Class Form1
 
             dirName = New System.IO.DirectoryInfo(srce).Name
 
-            strWork = " """ & srce & """ """ & dest & "\" & dirName & """ " & MirParam
+            robocopyArgs = " """ & srce & """ """ & dest & "\" & dirName & """ " & MirParam
             Try
                 MyProcess = New Process()
                 MyProcess.EnableRaisingEvents = True
                 With MyProcess.StartInfo
                     .FileName = robocopy
-                    .Arguments = strWork
+                    .Arguments = robocopyArgs
                     .UseShellExecute = False
                     .CreateNoWindow = True
                     .RedirectStandardInput = True
                     .RedirectStandardOutput = True
                     .RedirectStandardError = True
                     .WindowStyle = ProcessWindowStyle.Hidden
-                    .StandardOutputEncoding = systemencoding
-                    .StandardErrorEncoding = systemencoding
+                    .StandardOutputEncoding = oemEncoding
+                    .StandardErrorEncoding = oemEncoding
                 End With
                 AddHandler MyProcess.OutputDataReceived, AddressOf Async_Data_Received
                 AddHandler MyProcess.Exited, AddressOf MyProcess_Exited
@@ -483,22 +483,22 @@ Public Class Form1
 
             dirName = New System.IO.DirectoryInfo(srce).Name
 
-            strWork = " """ & srce & """ """ & dest & "\" & dirName & """ " & MonParam
+            robocopyArgs = " """ & srce & """ """ & dest & "\" & dirName & """ " & MonParam
             Try
                 MyProcess = New Process()
 
                 MyProcess.EnableRaisingEvents = True
                 With MyProcess.StartInfo
                     .FileName = robocopy
-                    .Arguments = strWork
+                    .Arguments = robocopyArgs
                     .UseShellExecute = False
                     .CreateNoWindow = True
                     .RedirectStandardInput = True
                     .RedirectStandardOutput = True
                     .RedirectStandardError = True
                     .WindowStyle = ProcessWindowStyle.Hidden
-                    .StandardOutputEncoding = systemencoding
-                    .StandardErrorEncoding = systemencoding
+                    .StandardOutputEncoding = oemEncoding
+                    .StandardErrorEncoding = oemEncoding
                 End With
                 AddHandler MyProcess.OutputDataReceived, AddressOf Async_Data_Received
                 AddHandler MyProcess.Exited, AddressOf MyProcess_Exited
