@@ -180,12 +180,10 @@ Public Class Form1
     End Sub
 
     Private Sub btnStart_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnStart.Click
-        Dim res As Boolean
         ' The button caption doubles as the run state, and Sync_Output also sets it from
         ' SeqCounter.
         If btnStart.Text = "Start" Then
-            res = Save()
-            If res = False Then Exit Sub
+            If Not Save() Then Exit Sub
             DoSync()
             btnStart.Text = "Stop"
         ElseIf btnStart.Text = "Stop" Then
@@ -258,13 +256,11 @@ Public Class Form1
     ''' </summary>
     Function Save() As Boolean
 
-        Dim ExitC As Boolean = 0
-
         StopProcess()
 
         If ListBox1.Items.Count <= 0 Then
             MsgBox("You need add at least one folder to Sync")
-            Return 0
+            Return False
         End If
 
         For I = 0 To ListBox1.Items.Count - 1
@@ -278,7 +274,7 @@ Public Class Form1
             ' with mirror "C:\Workspace\M" it does not.
             If InStr((TextBox1.Text & "\" & TestStrInfoName & "\").Replace("\"c, Path.DirectorySeparatorChar), TestStr.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar) = 1 Then
                 MsgBox("Cannot point Mirror to itself")
-                Return 0
+                Return False
             End If
         Next
 
@@ -292,14 +288,12 @@ Public Class Form1
 
         If TextBox1.Text = "" Then
             MsgBox("You need select your Mirror location")
-            Return 0
+            Return False
         End If
 
         iniWriter = New IO.StreamWriter(destFile)
         iniWriter.WriteLine(TextBox1.Text)
         iniWriter.Close()
-
-        ExitC = 1
 
         If CheckBox1.Checked Then
             Dim RunKeyReg = Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)
@@ -313,7 +307,7 @@ Public Class Form1
             RunKeyReg.Close()
         End If
 
-        Return ExitC
+        Return True
 
     End Function
 
