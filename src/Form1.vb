@@ -670,18 +670,15 @@ Public Class Form1
         If Not text Is Nothing Then
             ProgressBar1.Visible = True
             If text.Contains("%") Then
-                Dim kk() As String = text.Split("%"c)
+                Dim parts() As String = text.Split("%"c)
 
-                Dim nn As String
-                nn = kk(0)
-                Dim nmb As Double = 0
-                Double.TryParse(nn, nmb)
+                Dim percent As Double = 0
+                Double.TryParse(parts(0), percent)
 
                 ' Robocopy prints progress as, for example, "45.5%". The text before the first "%"
                 ' is parsed, and a failed parse leaves 0. Convert.ToInt32 rounds half to even, so
                 ' 45.5 gives 46 and 44.5 gives 44.
-                Dim proz As Integer = Convert.ToInt32(nmb)
-                SetProgressBar1(proz)
+                SetProgressBar1(Convert.ToInt32(percent))
             Else
                 ProgressBar1.Visible = False
             End If
