@@ -196,7 +196,7 @@ Public Class Form1
 
     Private Sub Restore()
         Dim srces As New IO.StreamReader(srceFile)
-        Dim dest As New IO.StreamReader(destFile)
+        Dim dests As New IO.StreamReader(destFile)
 
         ListBox1.Items.Clear()
         TextBox1.Text = ""
@@ -218,7 +218,7 @@ Public Class Form1
 
         ' Only the first line of mirror.ini is used. On an empty file, ReadLine gives Nothing,
         ' which the TextBox stores as "", and the window is then shown.
-        TextBox1.Text = dest.ReadLine
+        TextBox1.Text = dests.ReadLine
 
         If TextBox1.Text = "" Then
             Try
@@ -231,7 +231,7 @@ Public Class Form1
 
         End If
 
-        dest.Close()
+        dests.Close()
 
         Dim RunKeyReg = Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Windows\CurrentVersion\Run", True)
 
